@@ -563,7 +563,7 @@ Partial Public Class JK_Import_DorreLor
                     ' reader goes out of scope. The reader must be in scope
                     ' as long as you need more data.
 
-                    Dim enc1 As Text.Encoding = Text.Encoding.Default
+                    Dim enc1 As System.Text.Encoding = System.Text.Encoding.Default
 
                     Using parser As New FileIO.TextFieldParser(OpenFileDialog1.FileName, enc1)
 

@@ -163,7 +163,7 @@ Partial Public Class JK_Import_DorreLor
     ''' newly checked one acts. Every type switch clears the grid and disables Save, so rows loaded
     ''' under one import type are never saved under another.
     ''' </summary>
-    Private Sub RadioButton_Czas_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub RadioButton_Czas_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton_Czas.CheckedChanged
         If RadioButton_Czas.Checked = True Then
             Label_Rok_Miesiac.Visible = False
             NumericUpDown_Rok.Visible = False
@@ -178,7 +178,7 @@ Partial Public Class JK_Import_DorreLor
         End If
     End Sub
 
-    Private Sub RadioButton_Nieobecnosci_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub RadioButton_Nieobecnosci_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton_Nieobecnosci.CheckedChanged
         If RadioButton_Nieobecnosci.Checked = True Then
             Label_Rok_Miesiac.Visible = False
             NumericUpDown_Rok.Visible = False
@@ -197,7 +197,7 @@ Partial Public Class JK_Import_DorreLor
     ''' Allowances and per diems both enable and check the attribute option. The combined-column
     ''' option stays disabled for every type.
     ''' </summary>
-    Private Sub RadioButton_Dodatki_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub RadioButton_Dodatki_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton_Dodatki.CheckedChanged
         If RadioButton_Dodatki.Checked = True Then
             Label_Rok_Miesiac.Visible = False
             NumericUpDown_Rok.Visible = False
@@ -212,7 +212,7 @@ Partial Public Class JK_Import_DorreLor
         End If
     End Sub
 
-    Private Sub RadioButton_Diety_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub RadioButton_Diety_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton_Diety.CheckedChanged
         If RadioButton_Diety.Checked = True Then
             Label_Rok_Miesiac.Visible = False
             NumericUpDown_Rok.Visible = False
