@@ -195,7 +195,7 @@ Partial Public Class JK_Import_DorreLor
 
     ''' <summary>
     ''' Allowances and per diems both enable and check the attribute option. The combined-column
-    ''' option stays disabled for every type.
+    ''' option is enabled only by the zone change.
     ''' </summary>
     Private Sub RadioButton_Dodatki_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton_Dodatki.CheckedChanged
         If RadioButton_Dodatki.Checked = True Then
@@ -220,6 +220,26 @@ Partial Public Class JK_Import_DorreLor
             RB_Laczona.Enabled = False
             RB_Atrybut.Enabled = True
             RB_Atrybut.Checked = True
+            Label_Strefa.Visible = False
+            ComboBox_Strefa.Visible = False
+            Wyczysc_Dane()
+            Button_Zapisz.Enabled = False
+        End If
+    End Sub
+
+
+    ''' <summary>
+    ''' The zone change is the only import that reads the year and month controls and the combined
+    ''' column option, so only it shows and enables them.
+    ''' </summary>
+    Private Sub RadioButton_ZmianaStrefyPracy_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButton_ZmianaStrefyPracy.CheckedChanged
+        If RadioButton_ZmianaStrefyPracy.Checked = True Then
+            Label_Rok_Miesiac.Visible = True
+            NumericUpDown_Rok.Visible = True
+            ComboBox_Miesiac.Visible = True
+            RB_Laczona.Enabled = True
+            RB_Atrybut.Enabled = False
+            RB_Atrybut.Checked = False
             Label_Strefa.Visible = False
             ComboBox_Strefa.Visible = False
             Wyczysc_Dane()
