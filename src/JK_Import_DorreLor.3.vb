@@ -833,6 +833,10 @@ Partial Public Class JK_Import_DorreLor
 
                     oo()
 
+                ElseIf RadioButton_Zestawienia.Checked = True Then
+
+                    Wczytaj_Zestawienia(dt, licznik)
+
                 Else
 
 

@@ -44,6 +44,34 @@ Partial Public Class JK_Import_DorreLor
         Next
     End Sub
 
+    ''' <summary>Working-time summaries: a row per employee and period with the columns the save reads.</summary>
+    Private Sub Wczytaj_Zestawienia(dt As DataTable, ByRef licznik As Integer)
+        Label_Ostatnio.Text = "zestawienia czasu pracy z pliku : " & OpenFileDialog1.FileName
+        Try
+            Dim dt_Excel As DataTable = Wczytaj_Pierwszy_Arkusz()
+            Dim _kolumny As String() = {"data od", "data do", "praca dni", "praca godziny", "godziny nocne", "praca w swieta", "praca w dni wolne", "nadgodziny 50", "nadgodziny 100"}
+            Dodaj_Kolumny(dt, _kolumny)
+
+            For Each row As DataRow In dt_Excel.Rows
+                licznik = licznik + 1
+                Dim _mapowanie As DataRow = dt.NewRow
+                _mapowanie("Lp") = licznik
+                _mapowanie("pracownik") = row.Item("pracownik").ToString
+                For Each _kolumna In _kolumny
+                    _mapowanie(_kolumna) = row.Item(_kolumna).ToString
+                Next
+                _mapowanie("data od") = Format(JK_Data_Parse(row.Item("data od").ToString, ""), "yyyy-MM-dd")
+                _mapowanie("data do") = Format(JK_Data_Parse(row.Item("data do").ToString, ""), "yyyy-MM-dd")
+                dt.Rows.Add(_mapowanie)
+                oo()
+            Next
+
+        Catch ex As Exception
+            JK_Komunikat(JK_Funkcje_Graficzne._Tlo.Czerwony, JK_Funkcje_Graficzne._Ikona.Blad, "", ex.Message, "")
+            Button_Zapisz.Enabled = False
+        End Try
+    End Sub
+
     ''' <summary>Roger RCP working time: Nazwisko, Imie, Kod, Data, Od, Do, Strefa.</summary>
     Private Sub Wczytaj_CzasPracy_ROGER(dt As DataTable, ByRef licznik As Integer)
         Label_Ostatnio.Text = "czas pracy z pliku : " & OpenFileDialog1.FileName
