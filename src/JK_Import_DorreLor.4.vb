@@ -340,7 +340,7 @@ Partial Public Class JK_Import_DorreLor
                                 JK_Redukuj_Pamiec()
                             Catch ex As Exception
                                 _wiersz("status") = "pominięto!" & vbCrLf & ex.Message
-                                Form_Status_Dodaj_Opis("#CBłąd! " & _wiersz("Pracownik").ToString.Trim & " data: " & Format(CDate(_wiersz("data od")), "yyyy-MM-dd") & " - pominięto! " & vbCrLf & ex.Message, False, "", False, False)
+                                Form_Status_Dodaj_Opis("#CBłąd! " & _wiersz("Pracownik").ToString.Trim & " data: " & Format(CDate(_wiersz("data")), "yyyy-MM-dd") & " - pominięto! " & vbCrLf & ex.Message, False, "", False, False)
                             End Try
 
                             TSL_Status_Ustaw_IkoneTekst(Me, My.Resources.STOPY_16x16, "Importuję dane pracowników...", False, False)
