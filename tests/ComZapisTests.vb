@@ -4,10 +4,6 @@ Imports Npgsql
 Public Class ComZapisTests
     Inherits Test_Okna
 
-    Private Shared Function W(ParamArray komorki As Object()) As Object()
-        Return komorki
-    End Function
-
     <Fact>
     Public Sub Summaries_are_saved_through_the_session_and_an_unknown_employee_is_skipped()
         Dim kow = Pracownik("KOW", "Kowalski", "Jan")

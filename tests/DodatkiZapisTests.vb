@@ -3,10 +3,6 @@ Imports JK_Bibliotekax_4
 Public Class DodatkiZapisTests
     Inherits Test_Okna
 
-    Private Shared Function W(ParamArray komorki As Object()) As Object()
-        Return komorki
-    End Function
-
     Private Shared Function Historia() As String
         Return "" & Sql("cdn_test1", "SELECT string_agg(DOD_PraId || ' ' || DOD_Nazwa || ' ' || to_char(DOH_OkresOd, 'YYYY-MM-DD') || '..' || to_char(DOH_OkresDo, 'YYYY-MM-DD') || ' ' || to_char(DOH_WaznyOd, 'YYYY-MM-DD') || '..' || to_char(DOH_WaznyDo, 'YYYY-MM-DD') || ' ' || DOH_Wartosc1 || ' ' || coalesce(DOH_ListaPlacSymbol::text, '-'), '|' ORDER BY DOH_DohId) FROM cdn.Dodatki JOIN cdn.DodatkiHist ON DOD_DodId = DOH_DodId")
     End Function

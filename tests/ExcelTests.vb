@@ -3,10 +3,6 @@ Imports JK_Bibliotekax_4
 Public Class ExcelTests
     Inherits Test_Okna
 
-    Private Shared Function W(ParamArray komorki As Object()) As Object()
-        Return komorki
-    End Function
-
     <Fact>
     Public Sub Allowances_xls_read_the_configured_columns_and_both_period_forms()
         JK_Rejestry.Rejestr_Zapisz("Nazwa kolumny (XLS) zawierająca informacje o pracowniku", "Nr.ewid")

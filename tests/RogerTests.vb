@@ -3,10 +3,6 @@ Imports JK_Bibliotekax_4
 Public Class RogerTests
     Inherits Test_Okna
 
-    Private Shared Function W(ParamArray komorki As Object()) As Object()
-        Return komorki
-    End Function
-
     Private Shared Function Czas_Roger() As String
         Return Nowy_Skoroszyt(Arkusz("Eksport", W("Nazwisko", "Imie", "Kod", "Data", "Od", "Do", "Strefa"),
                                                 W("Kowalski", "Jan", "KOW", New Date(2026, 3, 2), New Date(1899, 12, 30, 7, 0, 0), New Date(1899, 12, 30, 15, 0, 0), "praca.pdst"),

@@ -5,6 +5,11 @@ Imports System.Security
 ''' <summary>Writes a small .xlsx for a test: text as inline strings, numbers, and dates (a date before 1900 is a time of day).</summary>
 Public Module Skoroszyt
 
+    ''' <summary>A row of cells.</summary>
+    Public Function W(ParamArray komorki As Object()) As Object()
+        Return komorki
+    End Function
+
     Public Function Arkusz(nazwa As String, ParamArray wiersze As Object()()) As KeyValuePair(Of String, Object()())
         Return New KeyValuePair(Of String, Object()())(nazwa, wiersze)
     End Function
@@ -24,11 +29,11 @@ Public Module Skoroszyt
             Wpis(zip, "xl/styles.xml", "<styleSheet xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main""><cellXfs count=""3""><xf numFmtId=""0""/><xf numFmtId=""14"" applyNumberFormat=""1""/><xf numFmtId=""20"" applyNumberFormat=""1""/></cellXfs></styleSheet>")
             For Each i In n
                 Dim dane As New Text.StringBuilder
-                For w = 0 To arkusze(i - 1).Value.Length - 1
-                    dane.Append("<row r=""" & (w + 1) & """>")
-                    For k = 0 To arkusze(i - 1).Value(w).Length - 1
-                        Dim adres = ChrW(AscW("A"c) + k) & (w + 1)
-                        Dim c As Object = arkusze(i - 1).Value(w)(k)
+                For nr = 0 To arkusze(i - 1).Value.Length - 1
+                    dane.Append("<row r=""" & (nr + 1) & """>")
+                    For k = 0 To arkusze(i - 1).Value(nr).Length - 1
+                        Dim adres = ChrW(AscW("A"c) + k) & (nr + 1)
+                        Dim c As Object = arkusze(i - 1).Value(nr)(k)
                         If c Is Nothing Then Continue For
                         If TypeOf c Is String Then
                             dane.Append("<c r=""" & adres & """ t=""inlineStr""><is><t>" & SecurityElement.Escape(c) & "</t></is></c>")

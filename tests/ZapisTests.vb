@@ -3,10 +3,6 @@ Imports JK_Bibliotekax_4
 Public Class ZapisTests
     Inherits Test_Okna
 
-    Private Shared Function W(ParamArray komorki As Object()) As Object()
-        Return komorki
-    End Function
-
     Private Shared Function Godziny(Optional warunek As String = "true") As String
         Return String.Join("|", Sql("cdn_test1", "SELECT string_agg(PPR_PraId || ' ' || to_char(PPR_Data, 'YYYY-MM-DD') || ' ' || PGR_Lp || ' ' || to_char(PGR_OdGodziny, 'HH24:MI') || '-' || to_char(PGR_DoGodziny, 'HH24:MI') || ' ' || PGR_Strefa || ' ' || PGR_DzlId || ' ' || PGR_PrjId, '|' ORDER BY PGR_PgrId) FROM cdn.PracPracaDniGodz JOIN cdn.PracPracaDni ON PGR_PprId = PPR_PprId WHERE " & warunek))
     End Function
