@@ -7,12 +7,17 @@ Public Class Form_Pusta
     Public TSCB_Wielofirmowosc As New ToolStripComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 200}
     Public TSL_Status As New ToolStripStatusLabel
     Public TS_ProgressBar As New ToolStripProgressBar With {.Visible = False}
-    Public WithEvents _Form_Opcje As New Button With {.Text = "Opcje", .Size = New Size(60, 23)}
+    Public WithEvents _Form_Opcje As New Button With {.Text = "...", .Size = New Size(22, 20)}
 
     Public Sub New()
         SS_Dolny.Items.AddRange(New ToolStripItem() {TSCB_Wielofirmowosc, TSL_Status, TS_ProgressBar})
         Controls.Add(SS_Dolny)
         Controls.Add(_Form_Opcje)
+    End Sub
+
+    Protected Overrides Sub OnLoad(e As EventArgs)
+        _Form_Opcje.BringToFront()
+        MyBase.OnLoad(e)
     End Sub
 
     ''' <summary>Makes the chosen company the current one.</summary>
