@@ -11,12 +11,12 @@ Public Module Module_JK_Tabele
     ''' <summary>The connection string of the current company.</summary>
     Public Polaczenie As String = ""
 
-    Public Function Firmy() As List(Of ConnectionStringSettings)
+    Friend Function Firmy() As List(Of ConnectionStringSettings)
         Return ConfigurationManager.ConnectionStrings.Cast(Of ConnectionStringSettings).Where(Function(c) c.ProviderName = "Npgsql").ToList
     End Function
 
     ''' <summary>Makes the named company the current one and remembers it.</summary>
-    Public Sub Ustaw_Firme(nazwa As String)
+    Friend Sub Ustaw_Firme(nazwa As String)
         Dim firma = Firmy.Find(Function(c) c.Name = nazwa)
         If firma Is Nothing Then Exit Sub
         Polaczenie = firma.ConnectionString
@@ -110,7 +110,7 @@ Public Module Module_JK_Tabele
     End Function
 
     ''' <summary>The program's T-SQL in PostgreSQL's words.</summary>
-    Public Function Tlumacz_TSQL(sql As String) As String
+    Private Function Tlumacz_TSQL(sql As String) As String
         ' N'...' literals lose the N: in PostgreSQL N' ' is of type character and drops its trailing space.
         sql = String.Concat(Regex.Split(sql, "('(?:[^']|'')*')").Select(Function(s) If(s.StartsWith("'"), s, Regex.Replace(s, "(?<!\w)N$", ""))))
         sql = Zamien_Convert(sql)
