@@ -366,11 +366,11 @@ Partial Public Class JK_Import_DorreLor
 
                                     'sprawdeznie czas pracy jako wartość liczbowa <> 0
                                     If ("" & row.Item(_Kolumna_daty.ColumnName)).ToString.Trim <> "" Then
-                                        ' A blank cell or a value of 0 hours makes no row. A comma
-                                        ' decimal separator is turned into a dot first.
+                                        ' A blank cell or a value of 0 hours makes no row. A dot
+                                        ' decimal separator is turned into a comma first.
                                         ' Non-numeric text throws and ends the whole sheet through
                                         ' the outer Catch.
-                                        If CDbl(("" & row.Item(_Kolumna_daty.ColumnName)).ToString.Trim.Replace(",", ".")) <> 0 Then
+                                        If CDbl(("" & row.Item(_Kolumna_daty.ColumnName)).ToString.Trim.Replace(".", ",")) <> 0 Then
 
                                             licznik = licznik + 1
                                             Dim _mapowanie As DataRow = dt.NewRow

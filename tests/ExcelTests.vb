@@ -54,14 +54,14 @@ Public Class ExcelTests
     Public Sub Time_xls_makes_a_row_per_day_with_hours_with_and_without_department_and_project()
         Otworz()
         Dim plik = Nowy_Skoroszyt(Arkusz("Czas pracy", W("Pracownik", "Wydział", "Projekt", New Date(2026, 3, 1), New Date(2026, 3, 2)),
-                                                       W("Kowalski Jan", "PROD", "P.1", 8, 6),
+                                                       W("Kowalski Jan", "PROD", "P.1", 8, 6.25),
                                                        W("Nowak Anna", "BIURO", "P.2", Nothing, 7),
                                                        W(Nothing, "BIURO", "P.3", 8, 8)))
         Dim dt = Wczytaj(Okno.RadioButton_CzasPracy_XLS, plik)
         Assert.Equal({"Kowalski Jan", "Kowalski Jan", "Nowak Anna"}, Kolumna(dt, "pracownik"))
         Assert.Equal({"2026-03-01", "2026-03-02", "2026-03-02"}, Kolumna(dt, "data"))
         Assert.Equal({"07:00:00", "07:00:00", "07:00:00"}, Kolumna(dt, "od"))
-        Assert.Equal({"15:00:00", "13:00:00", "14:00:00"}, Kolumna(dt, "do"))
+        Assert.Equal({"15:00:00", "13:15:00", "14:00:00"}, Kolumna(dt, "do"))
         Assert.False(dt.Columns.Contains("Projekt"))
 
         JK_Rejestry.Rejestr_Zapisz("Czy arkusz zawiera dla Czas pracy kolumne wydział", "Tak")
