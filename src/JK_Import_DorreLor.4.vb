@@ -262,7 +262,7 @@ Partial Public Class JK_Import_DorreLor
 
                                 Dim _Czy_Poprawny_pracownik As Boolean = False
 
-                                If RB_Laczona.Checked = True Then
+                                If RB_Laczona.Checked = True And _kolumna_ze_wskaznikiem_pracownika <> "pojedyncza kolumna" Then
                                     Select Case _kolumna_ze_wskaznikiem_pracownika
                                         Case "pojedyncza kolumna"
 

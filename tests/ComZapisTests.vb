@@ -96,9 +96,10 @@ Public Class ComZapisTests
         Okno.RB_Laczona.Checked = True
         For Each rodzaj In {"pojedyncza kolumna", "Imię + Nazwisko", "Nazwisko + Imię", "Nazwisko + Imię + DataUrodzenia"}
             JK_Rejestry.Rejestr_Zapisz("Rodzaj kolumny łączonej (Akronim/Kod pracownika)", rodzaj)
+            JK_Rejestry.Rejestr_Zapisz("Nazwy kolumn zawierającej łączony Akronim/Kod pracownika", If(rodzaj = "pojedyncza kolumna", "Kod", "Nazwisko + Imie + Urodzony"))
             Wczytaj(Okno.RadioButton_ZmianaStrefyPracy, plik)
             Zapisz()
-            Assert.Equal(If(rodzaj.EndsWith("DataUrodzenia"), "zaimportowano", "brak pracownika Kowalski Jan 1980-05-17 - pominięto!"), Kolumna(Okno.dt, "status")(1))
+            Assert.Equal(If(rodzaj.EndsWith("DataUrodzenia") Or rodzaj = "pojedyncza kolumna", "zaimportowano", "brak pracownika Kowalski Jan 1980-05-17 - pominięto!"), Kolumna(Okno.dt, "status")(1))
         Next
         Assert.Equal(kow & ":3 " & kow & ":3 " & now & ":1 " & now & ":1", strefy())
     End Sub
