@@ -96,16 +96,16 @@ Public Class ZapisTests
 
     <Fact>
     Public Sub Pay_rate_goes_into_the_newest_employment_row()
-        Dim kow = Pracownik("KOW", "Kowalski", "Jan")
-        Sql("cdn_test1", "INSERT INTO cdn.PracEtaty (PRE_PraId, PRE_Kod, PRE_Nazwisko, PRE_Imie1) VALUES (@p0, 'KOW', 'Kowalski', 'Jan')", kow)
+        Dim gor = Pracownik("GOR", "Górska", "Beata")
+        Sql("cdn_test1", "INSERT INTO cdn.PracEtaty (PRE_PraId, PRE_Kod, PRE_Nazwisko, PRE_Imie1) VALUES (@p0, 'GOR', 'Górska', 'Beata')", gor)
         Pracownik("NOW", "Nowak", "Anna")
         Otworz()
-        Wczytaj(Okno.RadioButton_Stawki, Nowy_Plik(".csv", "Kowalski Jan;KOW;1 250,50", "Brak Ktoś;BRK;100"))
+        Wczytaj(Okno.RadioButton_Stawki, Nowy_Plik(".csv", "Górska Beata;GOR;1 250,50", "Brak Ktoś;BRK;100"))
         Zapisz()
         Assert.Equal({"zaimportowano", "pominięto!" & vbCrLf & "brak pracownika"}, Kolumna(Okno.dt, "status"))
         Okno.RB_Akronim.Checked = True
         Wczytaj(Okno.RadioButton_Stawki, Nowy_Plik(".csv", "x;NOW;4300"))
         Zapisz()
-        Assert.Equal("KOW 0.00|KOW 1250.50|NOW 4300.00", Sql("cdn_test1", "SELECT string_agg(PRE_Kod || ' ' || PRE_ETAStawka, '|' ORDER BY PRE_PreId) FROM cdn.PracEtaty"))
+        Assert.Equal("GOR 0.00|GOR 1250.50|NOW 4300.00", Sql("cdn_test1", "SELECT string_agg(PRE_Kod || ' ' || PRE_ETAStawka, '|' ORDER BY PRE_PreId) FROM cdn.PracEtaty"))
     End Sub
 End Class
