@@ -264,8 +264,6 @@ Partial Public Class JK_Import_DorreLor
 
                                 If RB_Laczona.Checked = True And _kolumna_ze_wskaznikiem_pracownika <> "pojedyncza kolumna" Then
                                     Select Case _kolumna_ze_wskaznikiem_pracownika
-                                        Case "pojedyncza kolumna"
-
                                         Case "Imię + Nazwisko"
                                             Dim _dt_pracownikow As DataTable = Tabela_Select("PRI_Kod as Pracownik", "CDN.Pracidx", "rtrim(PRI_Imie1) + N' ' + rtrim(PRI_Nazwisko) = '" & _wiersz("Pracownik").ToString.Trim.Replace("'", "''") & "'", "", False, 0)
 
