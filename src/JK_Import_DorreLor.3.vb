@@ -486,7 +486,7 @@ Partial Public Class JK_Import_DorreLor
                         For Each row As DataRow In dt_Excel.Rows
 
                             licznik = licznik + 1
-                            If row.Item("W1_GodzOd") <> row.Item("W1_GodzDo") Then
+                            If row.Item("W1_GodzOd") & "" <> row.Item("W1_GodzDo") & "" Then
                                 ' Both shifts of one source row share the same Lp, because licznik
                                 ' rises once per source row. A shift whose start equals its end is
                                 ' skipped, and a single message is shown after the loop.
@@ -508,7 +508,7 @@ Partial Public Class JK_Import_DorreLor
                                 czy_Para = True
                             End If
 
-                            If row.Item("W2_GodzOd") <> row.Item("W2_GodzDo") Then
+                            If row.Item("W2_GodzOd") & "" <> row.Item("W2_GodzDo") & "" Then
                                 dt.Rows.Add()
                                 dt.Rows(dt.Rows.Count - 1)("Lp") = licznik
                                 If RB_Nazwisko.Checked = True Then

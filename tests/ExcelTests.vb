@@ -76,19 +76,20 @@ Public Class ExcelTests
         Otworz()
         Dim plik = Nowy_Skoroszyt(Arkusz("Czas_przepracowany", W("Nazwisko", "Imie", "Kod", "data", "W1_GodzOd", "W1_GodzDo", "W2_GodzOd", "W2_GodzDo"),
                                                                W("Kowalski", "Jan", "KOW", New Date(2026, 3, 2), "07:00", "15:00", "16:00", "18:00"),
-                                                               W("Nowak", "Anna", "NOW", New Date(2026, 3, 3), "08:00", "08:00", "09:00", "17:00")))
+                                                               W("Nowak", "Anna", "NOW", New Date(2026, 3, 3), "08:00", "08:00", "09:00", "17:00"),
+                                                               W("Zając", "Ewa", "ZAJ", New Date(2026, 3, 4), "06:00", "14:00", Nothing, Nothing)))
         Dim dt = Wczytaj(Okno.RadioButton_Kadromierz, plik)
-        Assert.Equal({"Kowalski Jan", "Kowalski Jan", "Nowak Anna"}, Kolumna(dt, "pracownik"))
-        Assert.Equal({"1", "1", "2"}, Kolumna(dt, "Lp"))
-        Assert.Equal({"2026-03-02", "2026-03-02", "2026-03-03"}, Kolumna(dt, "data"))
-        Assert.Equal({"07:00:00", "16:00:00", "09:00:00"}, Kolumna(dt, "od"))
-        Assert.Equal({"15:00:00", "18:00:00", "17:00:00"}, Kolumna(dt, "do"))
+        Assert.Equal({"Kowalski Jan", "Kowalski Jan", "Nowak Anna", "Zając Ewa"}, Kolumna(dt, "pracownik"))
+        Assert.Equal({"1", "1", "2", "3"}, Kolumna(dt, "Lp"))
+        Assert.Equal({"2026-03-02", "2026-03-02", "2026-03-03", "2026-03-04"}, Kolumna(dt, "data"))
+        Assert.Equal({"07:00:00", "16:00:00", "09:00:00", "06:00:00"}, Kolumna(dt, "od"))
+        Assert.Equal({"15:00:00", "18:00:00", "17:00:00", "14:00:00"}, Kolumna(dt, "do"))
         Assert.Equal("Pominieto pozycje gdzie godzina OD = DO", Module_Komunikat._Bledy_Ostatni_Komunikat)
 
         Okno.RB_Imie.Checked = True
-        Assert.Equal({"Jan Kowalski", "Jan Kowalski", "Anna Nowak"}, Kolumna(Wczytaj(Okno.RadioButton_Kadromierz, plik), "pracownik"))
+        Assert.Equal({"Jan Kowalski", "Jan Kowalski", "Anna Nowak", "Ewa Zając"}, Kolumna(Wczytaj(Okno.RadioButton_Kadromierz, plik), "pracownik"))
         Okno.RB_Akronim.Checked = True
-        Assert.Equal({"KOW", "KOW", "NOW"}, Kolumna(Wczytaj(Okno.RadioButton_Kadromierz, plik), "pracownik"))
+        Assert.Equal({"KOW", "KOW", "NOW", "ZAJ"}, Kolumna(Wczytaj(Okno.RadioButton_Kadromierz, plik), "pracownik"))
     End Sub
 
     <Fact>
