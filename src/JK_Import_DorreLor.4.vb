@@ -359,7 +359,7 @@ Partial Public Class JK_Import_DorreLor
 
                     For Each _mapowanie_stref In _parametr_splitted
 
-                        If _HashSet_Strefy.ContainsKey(_mapowanie_stref.Split(";")(0).ToLower) = False Then
+                        If _mapowanie_stref.Contains(";") AndAlso _HashSet_Strefy.ContainsKey(_mapowanie_stref.Split(";")(0).ToLower) = False Then
 
                             _wiersze_strefa = _dt_strefy.Select(" DST_Akronim = '" & _mapowanie_stref.Split(";")(1) & "' ")
                             If _wiersze_strefa.Length > 0 Then

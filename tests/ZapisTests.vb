@@ -62,7 +62,7 @@ Public Class ZapisTests
     <Fact>
     Public Sub Roger_time_maps_the_zone_and_does_not_save_a_repeat()
         Dim kow = Pracownik("KOW", "Kowalski", "Jan")
-        JK_Rejestry.Rejestr_Zapisz("ROGER - Mapowanie stref pracy (<1 strefa Roger>;<strefa Optima>#<2 strefa Roger>;<strefa Optima>#...", "Praca;Polska#Przerwa;przerwa")
+        JK_Rejestry.Rejestr_Zapisz("ROGER - Mapowanie stref pracy (<1 strefa Roger>;<strefa Optima>#<2 strefa Roger>;<strefa Optima>#...", "Praca;Polska#Przerwa;przerwa#")
         Otworz()
         Dim plik = Nowy_Skoroszyt(Arkusz("Eksport", W("Nazwisko", "Imie", "Kod", "Data", "Od", "Do", "Strefa"),
                                          W("Kowalski", "Jan", "KOW", New Date(2026, 3, 2), New Date(1899, 12, 30, 7, 0, 0), New Date(1899, 12, 30, 15, 0, 0), "PRACA"),
