@@ -787,7 +787,7 @@ Partial Public Class JK_Import_DorreLor
 
                                                     Else
 
-                                                        _Do_Daty2 = CDate(_Kod_poprzedniej_listy).AddMonths(1).AddDays(-1)
+                                                        _Do_Daty2 = CDate(_Kod_poprzedniej_listy).AddDays(-1)
                                                     End If
 
                                                     Tabela_WykonajPolecenie("update CDN.DodatkiHist set DOH_OkresDo = '" & Format(_Do_Daty2, "yyyy-MM-dd") & "' where DOH_DohId = " & _id_historii, False, 0)

@@ -42,7 +42,7 @@ Public Class DodatkiZapisTests
         Zapisz()
         Wczytaj(Okno.RadioButton_Dodatki, Premie("05-2026", 200))
         Zapisz()
-        Assert.Equal(kow & " Premia 1900-01-01..2026-05-31 2026-03-01..2026-03-31 100.00 -|" &
+        Assert.Equal(kow & " Premia 1900-01-01..2026-04-30 2026-03-01..2026-03-31 100.00 -|" &
                      kow & " Premia 2026-05-01..2999-12-31 2026-05-01..2026-05-31 200.00 -", Historia)
     End Sub
 
