@@ -87,18 +87,18 @@ Partial Public Class JK_Import_DorreLor
                     'Link do biblioteki ACE
                     'https://www.microsoft.com/en-us/download/details.aspx?id=54920
 
+                    Dim conn As OleDb.OleDbConnection
                     Try
                         'pobieramy dane z bazy w pliku xls
                         'muss die Dateiendung unterschieden werden: xls und xlsx 
 
                         Dim v_Arkusz As String = ""
 
-                        ' A failure while locating or reading the grafik sheet is swallowed here.
-                        ' The import then goes on with v_Arkusz empty, so every row gets an empty
-                        ' employee.
+                        ' A failure while locating or reading the grafik sheet closes the workbook
+                        ' and goes on to the outer Catch, which shows it and disables saving.
+                        Dim con As OleDb.OleDbConnection
                         Try
 
-                            Dim con As OleDb.OleDbConnection
                             con = New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & OpenFileDialog1.FileName & ";Extended Properties=""Excel 12.0 Xml;HDR=No;""")
                             Dim cmd As New OleDb.OleDbCommand
                             cmd.Connection = con
@@ -168,6 +168,8 @@ Partial Public Class JK_Import_DorreLor
 
                         Catch ex As Exception
                             oo()
+                            If con IsNot Nothing Then con.Dispose()
+                            Throw
                         End Try
 
 
@@ -178,7 +180,6 @@ Partial Public Class JK_Import_DorreLor
                         Dim provider As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & OpenFileDialog1.FileName & ";Extended Properties='Excel 12.0;HDR=No;Imex=1';"
                         Dim query As String = "SELECT * FROM [monitorowanie-czasu$]"
 
-                        Dim conn As OleDb.OleDbConnection
                         conn = New System.Data.OleDb.OleDbConnection(provider)
                         conn.Open()
 
@@ -226,6 +227,7 @@ Partial Public Class JK_Import_DorreLor
                         End If
 
                     Catch ex As Exception
+                        If conn IsNot Nothing Then conn.Dispose()
                         JK_Komunikat(JK_Funkcje_Graficzne._Tlo.Czerwony, JK_Funkcje_Graficzne._Ikona.Blad, "", ex.Message, "")
                         Button_Zapisz.Enabled = False
                     End Try
@@ -251,8 +253,8 @@ Partial Public Class JK_Import_DorreLor
 
                         Dim data_zaczecia_pracy_string As String = JK_Rejestry.Rejestr_Odczytaj("Godzina startu pracy pracowników (HH:mm)").ToString.Trim
 
+                        Dim con As OleDb.OleDbConnection
                         Try
-                            Dim con As OleDb.OleDbConnection
                             ' HDR=Yes is required here because the day columns are found by their
                             ' header text.
                             con = New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & OpenFileDialog1.FileName & ";Extended Properties=""Excel 12.0 Xml;HDR=Yes;Imex=1;""")
@@ -299,6 +301,8 @@ Partial Public Class JK_Import_DorreLor
 
                         Catch ex As Exception
                             oo()
+                            If con IsNot Nothing Then con.Dispose()
+                            Throw
                         End Try
 
                         If _wyczysc_dt = True Then
@@ -868,6 +872,7 @@ Partial Public Class JK_Import_DorreLor
                             dt.Columns.Add("lista", Type.GetType("System.String"))
                         End If
 
+                        Dim conn As OleDb.OleDbConnection
                         Try
                             'pobieramy dane z bazy w pliku xls
                             'muss die Dateiendung unterschieden werden: xls und xlsx 
@@ -877,7 +882,6 @@ Partial Public Class JK_Import_DorreLor
                             Dim provider As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & OpenFileDialog1.FileName & ";Extended Properties='Excel 12.0;HDR=YES';"
                             Dim query As String = "SELECT * FROM [premie$]"
 
-                            Dim conn As OleDb.OleDbConnection
                             conn = New System.Data.OleDb.OleDbConnection(provider)
                             conn.Open()
 
@@ -915,6 +919,7 @@ Partial Public Class JK_Import_DorreLor
                             Next
 
                         Catch ex As Exception
+                            If conn IsNot Nothing Then conn.Dispose()
                             JK_Komunikat(JK_Funkcje_Graficzne._Tlo.Czerwony, JK_Funkcje_Graficzne._Ikona.Blad, "", ex.Message, "")
                             Button_Zapisz.Enabled = False
                         End Try

@@ -63,8 +63,8 @@ Namespace Global.System.Data.OleDb
             Dim m = Regex.Match(zapytanie, "^\s*SELECT\s+(.*?)\s+FROM\s+\[(.*)\]\s*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             If Not m.Success Then Throw New InvalidOperationException("Błąd składni zapytania: " & zapytanie)
             Dim zrodlo As String = m.Groups(2).Value.Trim("'"c)
-            Dim nazwa As String = zrodlo.Substring(0, zrodlo.LastIndexOf("$"))
-            Dim zakres As String = zrodlo.Substring(zrodlo.LastIndexOf("$") + 1)
+            Dim nazwa As String = zrodlo.Substring(0, If(zrodlo.Contains("$"), zrodlo.LastIndexOf("$"), zrodlo.Length))
+            Dim zakres As String = zrodlo.Substring(nazwa.Length).TrimStart("$"c)
             Dim arkusz = Arkusze.Find(Function(a) String.Equals(a.Key, nazwa, StringComparison.OrdinalIgnoreCase))
             If arkusz.Key Is Nothing Then Throw New InvalidOperationException("The Microsoft Access database engine could not find the object '" & zrodlo & "'.")
 
