@@ -134,7 +134,7 @@ Partial Public Class JK_Import_DorreLor
                                 Dim _do As String = "1899-12-30 " & Format(CDate(_wiersz("do")), "HH:mm:ss")
 
 
-                                Dim _dt_tabela_PPR As DataTable = Tabela_Select("PPR_PprId", "CDN.PracPracaDniGodz INNER JOIN CDN.PracPracaDni ON CDN.PracPracaDniGodz.PGR_PprId = CDN.PracPracaDni.PPR_PprId", "PPR_PraId = " & _nr_pracownika & " AND format(PPR_Data,'yyyy-MM-dd') = '" & Format(CDate(_data), "yyyy-MM-dd") & "' AND PGR_Strefa = " & _strefa_uzytkownika & " AND format(PGR_OdGodziny,'HH:mm') >= '" & Format(CDate(_od), "HH:mm") & "' AND format(PGR_DoGodziny,'HH:mm') <= '" & Format(CDate(_do), "HH:mm") & "' ", "", False, 0)
+                                Dim _dt_tabela_PPR As DataTable = Tabela_Select("PPR_PprId", "CDN.PracPracaDniGodz INNER JOIN CDN.PracPracaDni ON CDN.PracPracaDniGodz.PGR_PprId = CDN.PracPracaDni.PPR_PprId", "PPR_PraId = " & _nr_pracownika & " AND format(PPR_Data,'yyyy-MM-dd') = '" & Format(CDate(_data), "yyyy-MM-dd") & "' AND PGR_Strefa = " & _strefa_uzytkownika & " AND format(PGR_OdGodziny,'HH:mm') < '" & Format(CDate(_do), "HH:mm") & "' AND format(PGR_DoGodziny,'HH:mm') > '" & Format(CDate(_od), "HH:mm") & "' ", "", False, 0)
 
                                 If _dt_tabela_PPR.Rows.Count = 0 Then
 
@@ -241,6 +241,8 @@ Partial Public Class JK_Import_DorreLor
                                 TSL_Status_Ustaw_IkoneTekst(Me, My.Resources.STOPY_16x16, "Importuję dane pracowników...", False, False)
                             Catch ex As Exception
                                 oo()
+                                _wiersz("status") = "pominięto!" & vbCrLf & ex.Message
+                                LOG_Zapisz_do_LOGu("Błąd! (RadioButton_Kadromierz) => " & ex.Message, "", "Ścieżka do plików LOG")
                             End Try
 
                             Application.DoEvents()
