@@ -100,8 +100,6 @@ Partial Public Class JK_Import_DorreLor
                         Try
 
                             con = New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & OpenFileDialog1.FileName & ";Extended Properties=""Excel 12.0 Xml;HDR=No;""")
-                            Dim cmd As New OleDb.OleDbCommand
-                            cmd.Connection = con
 
                             Dim dataSet As DataTable
 
@@ -146,16 +144,14 @@ Partial Public Class JK_Import_DorreLor
 
                             ' If no sheet matched, v_Arkusz is "" and this query fails into the
                             ' Catch below.
-                            Dim sheetName As String = "SELECT * FROM [" & v_Arkusz & "]"
-                            cmd = New OleDb.OleDbCommand
-                            cmd.Connection = con
+                            Dim query_Grafik As String = "SELECT * FROM [" & v_Arkusz & "]"
                             con.Open()
 
-                            Dim oleExcelCommand As OleDb.OleDbCommand = New OleDb.OleDbCommand(sheetName, con)
-                            Dim oleExcelReader As OleDb.OleDbDataAdapter = New System.Data.OleDb.OleDbDataAdapter(oleExcelCommand)
+                            Dim oleExcelCommand As OleDb.OleDbCommand = New OleDb.OleDbCommand(query_Grafik, con)
+                            Dim oleExcelAdapter As OleDb.OleDbDataAdapter = New System.Data.OleDb.OleDbDataAdapter(oleExcelCommand)
                             dataSet = New DataTable()
-                            oleExcelReader.Fill(dataSet)
-                            oleExcelReader.Dispose()
+                            oleExcelAdapter.Fill(dataSet)
+                            oleExcelAdapter.Dispose()
                             oleExcelCommand.Dispose()
 
                             con.Close()
@@ -200,7 +196,6 @@ Partial Public Class JK_Import_DorreLor
                         End If
 
                         'sprawdzenie czy czytać arkusz o długości > 2 kolumn zapobiec pobieraniu z arkuszy bez dużej wiedzy 
-                        Dim czy_czytać As Boolean = False
 
 
                         If dt_Misja.Columns.Count > 2 Then
@@ -258,8 +253,6 @@ Partial Public Class JK_Import_DorreLor
                             ' HDR=Yes is required here because the day columns are found by their
                             ' header text.
                             con = New OleDb.OleDbConnection("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & OpenFileDialog1.FileName & ";Extended Properties=""Excel 12.0 Xml;HDR=Yes;Imex=1;""")
-                            Dim cmd As New OleDb.OleDbCommand
-                            cmd.Connection = con
 
                             Dim dataSet As DataTable
 
@@ -284,16 +277,13 @@ Partial Public Class JK_Import_DorreLor
                             ' The configured sheet name gets "$", as ACE requires for a whole
                             ' sheet.
                             Dim query As String = "SELECT " & v_Kolumny & " FROM [" & v_Arkusz & "$]"
-                            cmd = New OleDb.OleDbCommand
-                            cmd.Connection = con
                             con.Open()
 
-                            Dim Excel As OleDb.OleDbCommand = New OleDb.OleDbCommand(query, con)
-                            Dim DataAdapt As OleDb.OleDbDataAdapter = New System.Data.OleDb.OleDbDataAdapter(Excel)
-                            dataSet = New System.Data.DataTable()
-                            DataAdapt.Fill(dt_xls)
-                            DataAdapt.Dispose()
-                            Excel.Dispose()
+                            Dim oleExcelCommand As OleDb.OleDbCommand = New OleDb.OleDbCommand(query, con)
+                            Dim oleExcelAdapter As OleDb.OleDbDataAdapter = New System.Data.OleDb.OleDbDataAdapter(oleExcelCommand)
+                            oleExcelAdapter.Fill(dt_xls)
+                            oleExcelAdapter.Dispose()
+                            oleExcelCommand.Dispose()
 
                             con.Close()
                             con.Dispose()
@@ -320,7 +310,6 @@ Partial Public Class JK_Import_DorreLor
 
 
                         'sprawdzenie czy czytać arkusz o długości > 1 kolumna zapobiec pobieraniu z arkuszy bez dużej wiedzy 
-                        Dim czy_czytać As Boolean = False
 
 
                         If dt_xls.Columns.Count > 1 Then
@@ -486,7 +475,7 @@ Partial Public Class JK_Import_DorreLor
                             dt.Columns.Add("do", Type.GetType("System.String"))
 
                         End If
-                        Dim czy_Para As Boolean = False
+                        Dim czy_Pominieto As Boolean = False
                         For Each row As DataRow In dt_Excel.Rows
 
                             licznik = licznik + 1
@@ -509,7 +498,7 @@ Partial Public Class JK_Import_DorreLor
                                 dt.Rows(dt.Rows.Count - 1)("od") = row.Item("W1_GodzOd") & ":00"
                                 dt.Rows(dt.Rows.Count - 1)("do") = row.Item("W1_GodzDo") & ":00"
                             Else
-                                czy_Para = True
+                                czy_Pominieto = True
                             End If
 
                             If row.Item("W2_GodzOd") & "" <> row.Item("W2_GodzDo") & "" Then
@@ -526,7 +515,7 @@ Partial Public Class JK_Import_DorreLor
                                 dt.Rows(dt.Rows.Count - 1)("od") = row.Item("W2_GodzOd") & ":00"
                                 dt.Rows(dt.Rows.Count - 1)("do") = row.Item("W2_GodzDo") & ":00"
                             Else
-                                czy_Para = True
+                                czy_Pominieto = True
                             End If
 
 
@@ -536,7 +525,7 @@ Partial Public Class JK_Import_DorreLor
 
                         ' Set when either shift of any row was skipped. It is reported once for
                         ' the whole file.
-                        If czy_Para = True Then
+                        If czy_Pominieto = True Then
                             JK_Komunikat(JK_Funkcje_Graficzne._Tlo.Czerwony, JK_Funkcje_Graficzne._Ikona.Blad, "", "||Pominieto pozycje gdzie godzina OD = DO", "")
                         End If
 
@@ -567,9 +556,8 @@ Partial Public Class JK_Import_DorreLor
                     ' reader goes out of scope. The reader must be in scope
                     ' as long as you need more data.
 
-                    Dim enc1 As System.Text.Encoding = System.Text.Encoding.Default
 
-                    Using parser As New FileIO.TextFieldParser(OpenFileDialog1.FileName, enc1)
+                    Using parser As New FileIO.TextFieldParser(OpenFileDialog1.FileName, System.Text.Encoding.Default)
 
                         parser.TextFieldType = FileIO.FieldType.Delimited
                         parser.SetDelimiters(";")
