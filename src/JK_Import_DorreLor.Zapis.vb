@@ -77,13 +77,13 @@ Partial Public Class JK_Import_DorreLor
                                 End If
 
                                 If _Czy_Poprawny_pracownik Then
-                                    Dim _pracownik_jako_etat As OP_KALBLib.CzasPracyClass
+                                    Dim _czas_pracy_pracownika As OP_KALBLib.CzasPracyClass
 
-                                    _pracownik_jako_etat = Pracownik.CzasPracy
+                                    _czas_pracy_pracownika = Pracownik.CzasPracy
                                     Dim Zestawienia As OP_KALBLib.ZestawieniaCzasuPracy
                                     Dim _zestawienie As OP_KALBLib.ZestCzasuPracy
 
-                                    Zestawienia = _pracownik_jako_etat.Zestawienia
+                                    Zestawienia = _czas_pracy_pracownika.Zestawienia
                                     _zestawienie = Zestawienia.AddNew
 
                                     _zestawienie.Okres.Od = _wiersz("data od")
@@ -127,7 +127,7 @@ Partial Public Class JK_Import_DorreLor
 
                                 Dim _nr_pracownika As Integer = _dt_pracownikow.Rows(0).Item(0)
                                 Dim _data As String = Format(CDate(_wiersz("data")), "yyyy-MM-dd") & " 00:00:00"
-                                Dim _identyfikator As String = ""
+                                Dim _wartosci As String = ""
                                 Dim _czas_modyfikacji As DateTime = Now
                                 Dim _strefa_uzytkownika As Integer = ComboBox_Strefa.SelectedValue
                                 Dim _od As String = "1899-12-30 " & Format(CDate(_wiersz("od")), "HH:mm:ss")
@@ -172,9 +172,9 @@ Partial Public Class JK_Import_DorreLor
                                         _LP = _dt_max_lp.Rows(0).Item("LP") + 1
                                     End If
 
-                                    _identyfikator = (_Idek_dodanego & "," & _LP & ",'" & _od & "','" & _do & "'," & _strefa_uzytkownika & "," & _wydzial_id & "," & _projekt_id & ",'',1")
+                                    _wartosci = (_Idek_dodanego & "," & _LP & ",'" & _od & "','" & _do & "'," & _strefa_uzytkownika & "," & _wydzial_id & "," & _projekt_id & ",'',1")
 
-                                    If Tabela_Insert("CDN.PracPracaDniGodz", "PGR_PprId, PGR_Lp, PGR_OdGodziny, PGR_DoGodziny, PGR_Strefa, PGR_DzlId, PGR_PrjId, PGR_Uwagi, PGR_OdbNadg", _identyfikator, "PGR_PgrId", "PGR_PgrId", False, 0) <> 0 Then
+                                    If Tabela_Insert("CDN.PracPracaDniGodz", "PGR_PprId, PGR_Lp, PGR_OdGodziny, PGR_DoGodziny, PGR_Strefa, PGR_DzlId, PGR_PrjId, PGR_Uwagi, PGR_OdbNadg", _wartosci, "PGR_PgrId", "PGR_PgrId", False, 0) <> 0 Then
                                         _wiersz("status") = "zaimportowano"
                                     Else
                                         _wiersz("status") = "niepowodzenie!"
@@ -204,7 +204,7 @@ Partial Public Class JK_Import_DorreLor
 
                                     Dim _nr_pracownika As Integer = _dt_pracownikow.Rows(0).Item(0)
                                     Dim _data As String = Format(CDate(_wiersz("data")), "yyyy-MM-dd") & " 00:00:00"
-                                    Dim _identyfikator As String = ""
+                                    Dim _wartosci As String = ""
                                     Dim _czas_modyfikacji As DateTime = Now
                                     Dim _strefa_uzytkownika As Integer = ComboBox_Strefa.SelectedValue
                                     Dim _od As String = "1899-12-30 " & _wiersz("od").ToString.Replace("'", "''")
@@ -226,9 +226,9 @@ Partial Public Class JK_Import_DorreLor
                                         _LP = _dt_max_lp.Rows(0).Item("LP") + 1
                                     End If
 
-                                    _identyfikator = (_Idek_dodanego & "," & _LP & ",'" & _od & "','" & _do & "'," & _strefa_uzytkownika & ",1,1,'',1")
+                                    _wartosci = (_Idek_dodanego & "," & _LP & ",'" & _od & "','" & _do & "'," & _strefa_uzytkownika & ",1,1,'',1")
 
-                                    If Tabela_Insert("CDN.PracPracaDniGodz", "PGR_PprId, PGR_Lp, PGR_OdGodziny, PGR_DoGodziny, PGR_Strefa, PGR_DzlId, PGR_PrjId, PGR_Uwagi, PGR_OdbNadg", _identyfikator, "PGR_PgrId", "PGR_PgrId", False, 0) <> 0 Then
+                                    If Tabela_Insert("CDN.PracPracaDniGodz", "PGR_PprId, PGR_Lp, PGR_OdGodziny, PGR_DoGodziny, PGR_Strefa, PGR_DzlId, PGR_PrjId, PGR_Uwagi, PGR_OdbNadg", _wartosci, "PGR_PgrId", "PGR_PgrId", False, 0) <> 0 Then
                                         _wiersz("status") = "zaimportowano"
                                     Else
                                         _wiersz("status") = "niepowodzenie!"
@@ -354,20 +354,20 @@ Partial Public Class JK_Import_DorreLor
                     Dim _wiersze_strefa As DataRow()
 
                     ' Wczytaj mapowanie stref Roger/Optima
-                    Dim _HashSet_Strefy As New Dictionary(Of String, Integer)
+                    Dim _Strefy_Optima As New Dictionary(Of String, Integer)
                     Dim _parametr As String = JK_Rejestry.Rejestr_Odczytaj("ROGER - Mapowanie stref pracy (<1 strefa Roger>;<strefa Optima>#<2 strefa Roger>;<strefa Optima>#...", False).ToString.Trim
 
                     Dim _parametr_splitted As String() = _parametr.Split("#")
 
                     For Each _mapowanie_stref In _parametr_splitted
 
-                        If _mapowanie_stref.Contains(";") AndAlso _HashSet_Strefy.ContainsKey(_mapowanie_stref.Split(";")(0).ToLower) = False Then
+                        If _mapowanie_stref.Contains(";") AndAlso _Strefy_Optima.ContainsKey(_mapowanie_stref.Split(";")(0).ToLower) = False Then
 
                             _wiersze_strefa = _dt_strefy.Select(" DST_Akronim = '" & _mapowanie_stref.Split(";")(1) & "' ")
                             If _wiersze_strefa.Length > 0 Then
-                                _HashSet_Strefy.Add(_mapowanie_stref.Split(";")(0).ToLower, _wiersze_strefa(0).Item("DST_DstId"))
+                                _Strefy_Optima.Add(_mapowanie_stref.Split(";")(0).ToLower, _wiersze_strefa(0).Item("DST_DstId"))
                             Else
-                                _HashSet_Strefy.Add(_mapowanie_stref.Split(";")(0).ToLower, 2)
+                                _Strefy_Optima.Add(_mapowanie_stref.Split(";")(0).ToLower, 2)
                             End If
 
                         End If
@@ -384,11 +384,11 @@ Partial Public Class JK_Import_DorreLor
 
                                 Dim _nr_pracownika As Integer = _dt_pracownikow.Rows(0).Item(0)
                                 Dim _data As String = Format(CDate(_wiersz("data")), "yyyy-MM-dd") & " 00:00:00"
-                                Dim _identyfikator As String = ""
+                                Dim _wartosci As String = ""
                                 Dim _czas_modyfikacji As DateTime = Now
 
                                 Dim _strefa_uzytkownika As Integer = 2
-                                If _HashSet_Strefy.TryGetValue(_wiersz("strefa").ToString.ToLower, _strefa_uzytkownika) = False Then
+                                If _Strefy_Optima.TryGetValue(_wiersz("strefa").ToString.ToLower, _strefa_uzytkownika) = False Then
                                     _strefa_uzytkownika = 2
                                 End If
 
@@ -412,13 +412,13 @@ Partial Public Class JK_Import_DorreLor
                                     _LP = _dt_max_lp.Rows(0).Item("LP") + 1
                                 End If
 
-                                _identyfikator = (_Idek_dodanego & "," & _LP & ",'" & _od & "','" & _do & "'," & _strefa_uzytkownika & ",1,1,'',1")
+                                _wartosci = (_Idek_dodanego & "," & _LP & ",'" & _od & "','" & _do & "'," & _strefa_uzytkownika & ",1,1,'',1")
 
                                 Dim _dt_czy_jest As DataTable = Tabela_Select("PGR_PprId", "CDN.PracPracaDniGodz", " PGR_PprId = " & _Idek_dodanego & " and PGR_OdGodziny = '" & _od & "' and PGR_DoGodziny = '" & _do & "' and PGR_Strefa = " & _strefa_uzytkownika, "", False, 0)
 
 
                                 If _dt_czy_jest.Rows.Count = 0 Then
-                                    If Tabela_Insert("CDN.PracPracaDniGodz", "PGR_PprId, PGR_Lp, PGR_OdGodziny, PGR_DoGodziny, PGR_Strefa, PGR_DzlId, PGR_PrjId, PGR_Uwagi, PGR_OdbNadg", _identyfikator, "PGR_PgrId", "PGR_PgrId", False, 0) <> 0 Then
+                                    If Tabela_Insert("CDN.PracPracaDniGodz", "PGR_PprId, PGR_Lp, PGR_OdGodziny, PGR_DoGodziny, PGR_Strefa, PGR_DzlId, PGR_PrjId, PGR_Uwagi, PGR_OdbNadg", _wartosci, "PGR_PgrId", "PGR_PgrId", False, 0) <> 0 Then
                                         _wiersz("status") = "zaimportowano"
                                     Else
                                         _wiersz("status") = "niepowodzenie!"
@@ -462,19 +462,15 @@ Partial Public Class JK_Import_DorreLor
                                 Dim _Okres_od As String = Format(CDate(_wiersz.Item("od")), "yyyy-MM-dd") & " 00:00:00"
                                 Dim _Okres_do As String = Format(CDate(_wiersz.Item("do")), "yyyy-MM-dd") & " 00:00:00"
 
-                                Dim _Nazwa_typ_nieobecnosci As String = _dt_nieobecnosci.Rows(0).Item("TNB_Nazwa")
-                                Dim _Typ_nieobecnosci As Integer = _dt_nieobecnosci.Rows(0).Item("TNB_TnbId")
-
                                 Dim _Dok_od As String = Format(CDate(_wiersz.Item("od")), "yyyy-MM-dd") & " 00:00:00"
                                 Dim _Dok_do As String = Format(CDate(_wiersz.Item("do")), "yyyy-MM-dd") & " 00:00:00"
 
 
-                                Dim _ID_Szablonu As String = "''"
                                 Dim _IdStref As Integer = 1
                                 Dim _IdWydzialu As Integer = 1
 
 
-                                Dim _wsqp_dodaj_nieobecnosc As String = "exec CDN.PracModyfikujNieobecnosc   " & _
+                                Dim _sql_dodaj_nieobecnosc As String = "exec CDN.PracModyfikujNieobecnosc   " & _
                                     _Nr_pracownika & _
                                     ",'" & _czas_modyfikacji & "'" & _
                                     ",NULL" & _
@@ -488,7 +484,7 @@ Partial Public Class JK_Import_DorreLor
                                     "," & _IdStref & _
                                     "," & _IdWydzialu
 
-                                _wiersz("status") = Tabela_WykonajPolecenie_Message(_wsqp_dodaj_nieobecnosc, False, "zaimportowano", "niepowodzenie!", True)
+                                _wiersz("status") = Tabela_WykonajPolecenie_Message(_sql_dodaj_nieobecnosc, False, "zaimportowano", "niepowodzenie!", True)
                             Else
                                 _wiersz("status") = "pominięto!" & vbCrLf & "brak nieobecności"
                             End If
@@ -532,7 +528,7 @@ Partial Public Class JK_Import_DorreLor
 
                         Dim _Czy_Sumowac_do_jednej_pozycji As Boolean = (JK_Rejestry.Rejestr_Odczytaj("Czy sumować diety do jednej pozycji dla pracownika <Tak/Nie>", False).ToString.Trim.ToUpper = "TAK")
                         Dim _Czy_Sumowac_diety_wg_kraju As Boolean = (JK_Rejestry.Rejestr_Odczytaj("Czy sumować diety wg kraju dla pracownika <Tak/Nie>", False).ToString.Trim.ToUpper = "TAK")
-                        Dim _Czy_zapisywac_jako_cala_dieta As Boolean = (JK_Rejestry.Rejestr_Odczytaj("Czy import diet zapisywać jako cały miesiąc czy jako osobne zapisy", False).ToString.Trim.ToUpper = "jako osobne zapisy".ToUpper)
+                        Dim _Czy_zapisywac_jako_osobne_zapisy As Boolean = (JK_Rejestry.Rejestr_Odczytaj("Czy import diet zapisywać jako cały miesiąc czy jako osobne zapisy", False).ToString.Trim.ToUpper = "jako osobne zapisy".ToUpper)
 
                         Dim _Atrybut_wiazacy_pracownika_z_plikiem As String = JK_Rejestry.Rejestr_Odczytaj("Atrybut wiążący pracownika z plikiem", False).ToString.Trim
                         Dim _Nazwa_kolumny_diet_kierowcow As String = JK_Rejestry.Rejestr_Odczytaj("Nazwa kolumny diet kierowców", False).ToString.Trim
@@ -541,8 +537,8 @@ Partial Public Class JK_Import_DorreLor
 
                         Dim _Hashmapa_kraje As New Dictionary(Of String, String)
 
-                        For Each kolumna As DataRow In Tabela_Select("Kra_Nazwa, Kra_Kod", "CDN.Kraje", "", "", True, 0).Rows
-                            _Hashmapa_kraje.Add(kolumna.Item("Kra_Nazwa").trim.ToUpper, kolumna.Item("Kra_Kod").trim.ToUpper)
+                        For Each kraj As DataRow In Tabela_Select("Kra_Nazwa, Kra_Kod", "CDN.Kraje", "", "", True, 0).Rows
+                            _Hashmapa_kraje.Add(kraj.Item("Kra_Nazwa").trim.ToUpper, kraj.Item("Kra_Kod").trim.ToUpper)
                         Next
 
                         Form_Status_Dodaj_Opis_Debug("Liczba pracowników do przeniesienia: " & dt.Rows.Count, False, "", False)
@@ -596,7 +592,7 @@ Partial Public Class JK_Import_DorreLor
                                                 dDieta = dPracownik.PracDiety.AddNew
                                                 dDieta.Kraj = ""
 
-                                                If _Czy_zapisywac_jako_cala_dieta Then
+                                                If _Czy_zapisywac_jako_osobne_zapisy Then
                                                     dDieta.OkresOd = Format(_Okres_od, "yyyy-MM-" & Format(dPracownik.PracDiety.Count + 1, "00"))
                                                     dDieta.OkresDo = dDieta.OkresOd
                                                 Else
@@ -621,7 +617,7 @@ Partial Public Class JK_Import_DorreLor
                                         Else
                                             dDieta = dPracownik.PracDiety.AddNew
                                             dDieta.Kraj = _Hashmapa_kraje(wiersz("Kraj").ToString.Trim.ToUpper)
-                                            If _Czy_zapisywac_jako_cala_dieta Then
+                                            If _Czy_zapisywac_jako_osobne_zapisy Then
                                                 dDieta.OkresOd = Format(_Okres_od, "yyyy-MM-" & Format(dPracownik.PracDiety.Count + 1, "00"))
                                                 dDieta.OkresDo = dDieta.OkresOd
                                             Else
@@ -662,7 +658,7 @@ Partial Public Class JK_Import_DorreLor
                     TSL_Status.Text = "Koniec importu."
 
                 Else
-                    Dim _do_premii As String = "DOD_PraId" & vbTab & ",DOD_Nazwa" & vbTab & ",DOD_RdzId" & vbTab & ",DOD_Rodzaj" & vbTab
+                    Dim _premie_kolumny As String = "DOD_PraId" & vbTab & ",DOD_Nazwa" & vbTab & ",DOD_RdzId" & vbTab & ",DOD_Rodzaj" & vbTab
                     Dim _premie_historia_kolumny As String = "DOH_DodId, DOH_TwpId, DOH_ListaPlacSymbol, DOH_Nazwa, DOH_OkresOd, DOH_OkresDo, DOH_WaznyOd, DOH_WaznyDo, DOH_Wartosc1, DOH_Wartosc2, DOH_PozyczkaNr, DOH_Opis, DOH_OpeZalId, DOH_StaZalId, DOH_TS_Zal, DOH_OpeModId, DOH_StaModId, DOH_TS_Mod, DOH_OpeModKod, DOH_OpeModNazwisko, DOH_OpeZalKod, DOH_OpeZalNazwisko"
                     Dim _premie_dane As String = ""
                     Dim _premie_historia_dane As String = ""
@@ -705,9 +701,9 @@ Partial Public Class JK_Import_DorreLor
                                             Dim _Okres_od As String = Format(JK_Data_Parse(_pracownik_z_pliku("okres"), ""), "yyyy-MM-01")
                                             Dim _Okres_do As String = Format(CDate(_Okres_od).AddMonths(1).AddDays(-1), "yyyy-MM-dd")
 
-                                            Dim _kwota_do As Double = IIf((_pracownik_z_pliku(kolumna.ColumnName) & "").ToString.Trim = "", "0", (_pracownik_z_pliku(kolumna.ColumnName) & "").ToString.Trim.Replace(".", ","))
+                                            Dim _kwota As Double = IIf((_pracownik_z_pliku(kolumna.ColumnName) & "").ToString.Trim = "", "0", (_pracownik_z_pliku(kolumna.ColumnName) & "").ToString.Trim.Replace(".", ","))
 
-                                            If _Czy_Importowac_Zerowe_Dodatki = True Or (_Czy_Importowac_Zerowe_Dodatki = False And _kwota_do <> 0) Then
+                                            If _Czy_Importowac_Zerowe_Dodatki = True Or (_Czy_Importowac_Zerowe_Dodatki = False And _kwota <> 0) Then
 
                                                 Dim _dt_WczesniejszaPremia As DataTable = Tabela_Select("*", "CDN.Dodatki INNER JOIN CDN.DodatkiHist ON CDN.Dodatki.DOD_DodId = CDN.DodatkiHist.DOH_DodId", "(CDN.Dodatki.DOD_PraId =" & _dt_pracownikow_Pre.Rows(0).Item("PRE_PraId") & ") AND (CDN.Dodatki.DOD_Nazwa = '" & _dt_Premie_z_bazy.Rows(0).Item("TWP_Nazwa") & "') AND (CDN.DodatkiHist.DOH_WaznyOd = CONVERT(DATETIME, '" & _Okres_od & " 00:00:00', 102)) AND (CDN.DodatkiHist.DOH_WaznyDo = CONVERT(DATETIME, '" & _Okres_do & " 00:00:00', 102))", "", False, 0)
 
@@ -715,7 +711,7 @@ Partial Public Class JK_Import_DorreLor
 
                                                     Dim _nr_premii As Integer
 
-                                                    _nr_premii = Tabela_Insert("CDN.Dodatki", _do_premii, _premie_dane, "DOD_DodId", "DOD_DodId", False, 0)
+                                                    _nr_premii = Tabela_Insert("CDN.Dodatki", _premie_kolumny, _premie_dane, "DOD_DodId", "DOD_DodId", False, 0)
 
                                                     If _nr_premii <> 0 Then
                                                         Dim _Wartosc1 As String = IIf((_pracownik_z_pliku(kolumna.ColumnName) & "").ToString.Trim = "", "0", (_pracownik_z_pliku(kolumna.ColumnName) & "").ToString.Trim.Replace(",", "."))
@@ -757,16 +753,16 @@ Partial Public Class JK_Import_DorreLor
 
                                             Dim _Wartosc1 As String = IIf((_pracownik_z_pliku(kolumna.ColumnName) & "").ToString.Trim = "", "0", (_pracownik_z_pliku(kolumna.ColumnName) & "").ToString.Trim.Replace(",", "."))
 
-                                            Dim _Wartosc2 As Double = IIf((_pracownik_z_pliku(kolumna.ColumnName) & "").ToString.Trim = "", "0", (_pracownik_z_pliku(kolumna.ColumnName) & "").ToString.Trim.Replace(".", ","))
+                                            Dim _kwota As Double = IIf((_pracownik_z_pliku(kolumna.ColumnName) & "").ToString.Trim = "", "0", (_pracownik_z_pliku(kolumna.ColumnName) & "").ToString.Trim.Replace(".", ","))
 
 
-                                            If _Czy_Importowac_Zerowe_Dodatki = True Or (_Czy_Importowac_Zerowe_Dodatki = False And _Wartosc2 <> 0) Then
+                                            If _Czy_Importowac_Zerowe_Dodatki = True Or (_Czy_Importowac_Zerowe_Dodatki = False And _kwota <> 0) Then
 
                                                 Dim _okres_dok_od As String = Format(JK_Data_Parse(_pracownik_z_pliku.Item("okres").ToString, ""), "yyyy-MM-01")
                                                 Dim _okres_dok_do As String = Format(CDate(_okres_dok_od).AddMonths(1).AddDays(-1), "yyyy-MM-dd")
 
-                                                Dim _Kod_poprzedniej_listy As String = "1900-01-01"
-                                                Dim _Do_Daty2 As Date = "2999-12-31"
+                                                Dim _Okres_od_nowego As String = "1900-01-01"
+                                                Dim _Okres_do_poprzedniego As Date = "2999-12-31"
 
                                                 Dim _id_historii As Integer = -1
 
@@ -783,20 +779,20 @@ Partial Public Class JK_Import_DorreLor
 
                                                     _id_historii = _dt_WczesniejszaPremia.Rows(0).Item("DOH_DohId")
 
-                                                    _Kod_poprzedniej_listy = _okres_dok_od
+                                                    _Okres_od_nowego = _okres_dok_od
 
                                                     If Importuj_Bez_Daty_Konca = True Then
 
                                                     Else
 
-                                                        _Do_Daty2 = CDate(_Kod_poprzedniej_listy).AddDays(-1)
+                                                        _Okres_do_poprzedniego = CDate(_Okres_od_nowego).AddDays(-1)
                                                     End If
 
-                                                    Tabela_WykonajPolecenie("update CDN.DodatkiHist set DOH_OkresDo = '" & Format(_Do_Daty2, "yyyy-MM-dd") & "' where DOH_DohId = " & _id_historii, False, 0)
+                                                    Tabela_WykonajPolecenie("update CDN.DodatkiHist set DOH_OkresDo = '" & Format(_Okres_do_poprzedniego, "yyyy-MM-dd") & "' where DOH_DohId = " & _id_historii, False, 0)
                                                     oo()
 
                                                 Else
-                                                    _nr_premii = Tabela_Insert("CDN.Dodatki", _do_premii, _premie_dane, "DOD_DodId", "DOD_DodId", False, 0)
+                                                    _nr_premii = Tabela_Insert("CDN.Dodatki", _premie_kolumny, _premie_dane, "DOD_DodId", "DOD_DodId", False, 0)
                                                     If _nr_premii <> 0 Then
                                                     Else
                                                         _Ostatni_Status = "niepowodzenie"
@@ -804,7 +800,7 @@ Partial Public Class JK_Import_DorreLor
                                                     End If
                                                 End If
 
-                                                _premie_historia_dane = _nr_premii & "," & _dt_Premie_z_bazy.Rows(0).Item("TWP_TwpId") & "," & _id_listy_plac & ",'" & _dt_Premie_z_bazy.Rows(0).Item("TWP_Nazwa") & "','" & _Kod_poprzedniej_listy & " 00:00:00','" & "2999-12-31 00:00:00','" & _okres_dok_od & " 00:00:00','" & _okres_dok_do & " 00:00:00'," & _Wartosc1 & ",0,'','',1,1,'" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',1,1,'" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "','ADMIN','Administrator','ADMIN','Administrator'"
+                                                _premie_historia_dane = _nr_premii & "," & _dt_Premie_z_bazy.Rows(0).Item("TWP_TwpId") & "," & _id_listy_plac & ",'" & _dt_Premie_z_bazy.Rows(0).Item("TWP_Nazwa") & "','" & _Okres_od_nowego & " 00:00:00','" & "2999-12-31 00:00:00','" & _okres_dok_od & " 00:00:00','" & _okres_dok_do & " 00:00:00'," & _Wartosc1 & ",0,'','',1,1,'" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',1,1,'" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "','ADMIN','Administrator','ADMIN','Administrator'"
 
 
                                                 If Tabela_Insert("CDN.DodatkiHist", _premie_historia_kolumny, _premie_historia_dane, " DOH_DohId", " DOH_DohId", False, 0) <> 0 Then
